@@ -6,6 +6,9 @@ Imports Symbol.RFID3
 ''' </summary>
 Public Class clsRfidFX7500
     Implements IRfidReader
+    Implements IDisposable
+
+    Public Event DeviceDisconnected(ByVal sender As Object, ByVal e As EventArgs) Implements IRfidReader.DeviceDisconnected
 
     Public Event TagFound(ByVal sender As Object, ByVal teaEventArgs As TagEventArgs) Implements IRfidReader.TagFound
     Public Event TagAdded(ByVal sender As Object, ByVal teaEventArgs As TagEventArgs) Implements IRfidReader.TagAdded

@@ -11,6 +11,12 @@ Public Class frmMovements
         SetMovementStatus()
     End Sub
 
+    Private Sub frmMovements_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        ' Clearing the WithEvents field unhooks the handlers, so devices closed at shutdown do not
+        ' call into this disposed form.
+        Me.m_dmDevices = Nothing
+    End Sub
+
     Private Sub ittPickUp_Click(sender As Object, e As EventArgs) Handles ittPickUp.Click
         Log.LogInfo("PickUp button tapped.")
         Log.LogTrace("Getting current location.")
