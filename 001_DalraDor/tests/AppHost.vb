@@ -21,7 +21,10 @@ Public Class AppHost
         m_tMain.SetApartmentState(ApartmentState.STA)
         m_tMain.Start()
         WaitFor(Function() MainForm IsNot Nothing AndAlso MainForm.IsHandleCreated AndAlso Movements IsNot Nothing)
+        m_tUpload = DirectCast(GetType(clsDataStore).GetField("m_tUploadThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(modMain.DataStore), Thread)
     End Sub
+
+    Private m_tUpload As Thread
 
     ''' <summary>Points the settings folder at a new empty folder and returns it.</summary>
     Public Shared Function UseFreshDataHome() As String
@@ -91,8 +94,27 @@ Public Class AppHost
 
     ''' <summary>Raises a control's Click as a tap on it does.</summary>
     Public Shared Sub Tap(ctlControl As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctlControl, New Object() {EventArgs.Empty})
+        Raise(ctlControl, "OnClick", EventArgs.Empty)
     End Sub
+
+    ''' <summary>Calls a control's protected On... method, as the user's action on it does.</summary>
+    Public Shared Sub Raise(ctlControl As Control, strMethod As String, eaArgs As EventArgs)
+        Dim tType As Type = ctlControl.GetType()
+        Dim miMethod As Reflection.MethodInfo = Nothing
+        Do While miMethod Is Nothing
+            miMethod = tType.GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+            tType = tType.BaseType
+        Loop
+        miMethod.Invoke(ctlControl, New Object() {eaArgs})
+    End Sub
+
+    ''' <summary>Opens a Settings menu entry and returns the page it pushed.</summary>
+    Public Function OpenSettingsPage(Of T As Form)(fnItem As Func(Of frmMain, ToolStripMenuItem)) As T
+        Dim frmMainForm As frmMain = MainForm
+        OnUi(frmMainForm, Sub() fnItem(frmMainForm).PerformClick())
+        WaitFor(Function() OpenForm(Of T)() IsNot Nothing)
+        Return OpenForm(Of T)()
+    End Function
 
     ''' <summary>Closes the main window if it is still open and waits until Main has returned.</summary>
     Public Function Shutdown() As Boolean
@@ -103,12 +125,13 @@ Public Class AppHost
         Catch ex As InvalidOperationException
             ' Already closing.
         End Try
-        Dim blnEnded As Boolean = m_tMain.Join(TimeSpan.FromSeconds(30))
+        ' Main has ended, and so has the local store's upload thread.
+        Dim blnEnded As Boolean = m_tMain.Join(TimeSpan.FromSeconds(30)) AndAlso m_tUpload.Join(TimeSpan.FromSeconds(30))
         m_tMain = Nothing
         Return blnEnded
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Shutdown()
+        If Not Shutdown() Then Throw New TimeoutException("The program did not end.")
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Mono.Data.Sqlite
 
 ''' <summary>
@@ -59,10 +58,7 @@ Public Class MovementsTests
             AppHost.WaitFor(Function() DeviceManager.AnalogDevice IsNot Nothing AndAlso DeviceManager.BarcodeDevice IsNot Nothing AndAlso DeviceManager.RfidDevice IsNot Nothing)
 
             Dim frmAnalog As frmAnalogInputEmulator = AppHost.OpenForm(Of frmAnalogInputEmulator)()
-            AppHost.OnUi(frmAnalog, Sub()
-                                        frmAnalog.tbVoltage.Value = 40
-                                        frmAnalog.GetType().GetMethod("tbVoltage_Scroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmAnalog, New Object() {frmAnalog.tbVoltage, EventArgs.Empty})
-                                    End Sub)
+            SettingsScreensTests.SetVoltage(40)
             AppHost.WaitFor(Function() DeviceManager.HeightValid)
             ' Nothing is calibrated yet, so the panel shows Uncal.
             Assert.False(DeviceManager.HeightCalibrated)
