@@ -74,8 +74,8 @@ Public Class AppHost
         Loop
     End Sub
 
-    ''' <summary>Answers the open message box whose caption is given.</summary>
-    Public Shared Sub Answer(strCaption As String, drResult As DialogResult)
+    ''' <summary>Answers the open message box whose caption is given, and returns its text.</summary>
+    Public Shared Function Answer(strCaption As String, drResult As DialogResult) As String
         Dim frmBox As Form = Nothing
         WaitFor(Function()
                     SyncLock Application.OpenForms
@@ -83,9 +83,12 @@ Public Class AppHost
                     End SyncLock
                     Return frmBox IsNot Nothing
                 End Function)
+        ' Mono's message box keeps its text in this field.
+        Dim strText As String = CStr(frmBox.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frmBox))
         frmBox.BeginInvoke(New Action(Sub() frmBox.DialogResult = drResult))
         WaitFor(Function() frmBox.IsDisposed OrElse Not frmBox.Visible)
-    End Sub
+        Return strText
+    End Function
 
     ''' <summary>A control of a form by its name, private ones included.</summary>
     Public Shared Function Find(Of T As Control)(ctlParent As Control, strName As String) As T
