@@ -47,14 +47,19 @@ Public Class DatabaseTests
 
     Private Shared Sub MoveOnce(ahApp As AppHost, strTag As String)
         Dim frmPage As frmMovements = ahApp.Movements
-        DeviceManager.Location = "R01A1"
-        DeviceManager.SetManualHeight(1.5D)
-        DeviceManager.Tag = strTag
+        ' Entered on the window's thread, as the keypad dialogs do.
+        AppHost.OnUi(frmPage, Sub()
+                                  DeviceManager.Location = "R01A1"
+                                  DeviceManager.SetManualHeight(1.5D)
+                                  DeviceManager.Tag = strTag
+                              End Sub)
         AppHost.WaitFor(Function() AppHost.OnUi(frmPage, Function() frmPage.ittPickUp.Tappable))
-        AppHost.OnUi(frmPage, Sub() AppHost.Tap(frmPage.ittPickUp))
-        DeviceManager.Location = "R09Z9"
-        DeviceManager.SetManualHeight(0.25D)
-        AppHost.OnUi(frmPage, Sub() AppHost.Tap(frmPage.ittSetDown))
+        AppHost.OnUi(frmPage, Sub()
+                                  AppHost.Tap(frmPage.ittPickUp)
+                                  DeviceManager.Location = "R09Z9"
+                                  DeviceManager.SetManualHeight(0.25D)
+                                  AppHost.Tap(frmPage.ittSetDown)
+                              End Sub)
         Assert.False(DataStore.MovementInProgress)
     End Sub
 

@@ -150,19 +150,24 @@ Public Class MovementsTests
             strHome = ahApp.DataHome
             Dim frmPage As frmMovements = ahApp.Movements
 
-            ' Pick Up needs a location, a valid calibrated height and a tag.
-            DeviceManager.Location = "R01A2"
-            DeviceManager.SetManualHeight(1.25D)
-            AppHost.OnUi(frmPage, Sub() AppHost.Tap(frmPage.ittPickUp))
+            ' Pick Up needs a location, a valid calibrated height and a tag, entered on the
+            ' window's thread as the keypad dialogs do.
+            AppHost.OnUi(frmPage, Sub()
+                                      DeviceManager.Location = "R01A2"
+                                      DeviceManager.SetManualHeight(1.25D)
+                                      AppHost.Tap(frmPage.ittPickUp)
+                                  End Sub)
             Assert.False(DataStore.MovementInProgress)
-            DeviceManager.Tag = "TAG1"
+            AppHost.OnUi(frmPage, Sub() DeviceManager.Tag = "TAG1")
             AppHost.WaitFor(Function() AppHost.OnUi(frmPage, Function() frmPage.ittPickUp.Tappable))
             Assert.False(AppHost.OnUi(frmPage, Function() frmPage.ittSetDown.Tappable))
             AppHost.OnUi(frmPage, Sub() AppHost.Tap(frmPage.ittPickUp))
             Assert.True(DataStore.MovementInProgress)
 
-            DeviceManager.Location = "R09Z9"
-            AppHost.OnUi(frmPage, Sub() AppHost.Tap(frmPage.ittSetDown))
+            AppHost.OnUi(frmPage, Sub()
+                                      DeviceManager.Location = "R09Z9"
+                                      AppHost.Tap(frmPage.ittSetDown)
+                                  End Sub)
             Assert.False(DataStore.MovementInProgress)
             ' No server is set, so the finished row stays in the local store.
             Assert.Equal({"TAG1|R01A2|R09Z9|False"}, MovementRows(strHome))

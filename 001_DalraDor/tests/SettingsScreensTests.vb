@@ -113,8 +113,7 @@ Public Class SettingsScreensTests
 
             Assert.Equal("Stillages imported successfully.", Import(ahApp, "RFID,Name" & vbCrLf & "ab-12 cd,Stillage 7" & vbCrLf & "e2 00,""Rack, """"B"""""""))
             Assert.Equal(1, intRedraws)
-            DeviceManager.Tag = "AB12CD"
-            Assert.Equal("Stillage 7", DataStore.GetStillageName(DeviceManager.Tag))
+            Assert.Equal("Stillage 7", DataStore.GetStillageName("AB12CD"))
             Assert.Equal("Rack, ""B""", DataStore.GetStillageName("e2-00"))
             ' A tag with no stored name is shown as itself.
             Assert.Equal("FFFF", DataStore.GetStillageName("FFFF"))
