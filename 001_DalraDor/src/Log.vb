@@ -156,7 +156,8 @@ Public NotInheritable Class Log
   sbBuilder.AppendLine(strLeader & "Exception type: " & ex.GetType.Name)
   sbBuilder.AppendLine(strLeader & "Message: " & FixTextOffset(ex.Message, strLeader & "    "))
   sbBuilder.AppendLine(strLeader & "Call stack:")
-  sbBuilder.AppendLine(strLeader & "    " & FixTextOffset(ex.StackTrace, strLeader & "    "))
+  ' An exception that was never thrown has no stack trace; its call stack is left empty.
+  sbBuilder.AppendLine(strLeader & "    " & FixTextOffset(If(ex.StackTrace, ""), strLeader & "    "))
 
   If ex.InnerException IsNot Nothing Then
    sbBuilder.AppendLine(strLeader & "Inner exception:")

@@ -44,6 +44,12 @@ Public Class ucTagDisplay
 
     End Sub
 
+    Private Sub ucTagDisplay_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        ' Clearing the WithEvents field unhooks the reader handlers, so a reader that outlives this
+        ' list does not call into it after disposal.
+        m_rRfid = Nothing
+    End Sub
+
 #Region "RFID events and invocations"
     Private Delegate Sub OnBestTagUpdatedDelegate(tTag As Tag)
     Private Sub OnBestTagUpdated(tTag As Tag)

@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
-
 ''' <summary>
 ''' The central SQL Server jobs against the stand-in in stubs/SqlServer, started on a free loopback
 ''' port: upload of finished movements, Test connection and the database list.
@@ -88,18 +85,25 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub AFailedUploadKeepsTheRowUntilTheNextStart()
-        Dim tlProbe As New TcpListener(IPAddress.Loopback, 0)
-        tlProbe.Start()
-        Dim intPort As Integer = CType(tlProbe.LocalEndpoint, IPEndPoint).Port
-        tlProbe.Stop()
-
+    Public Sub AFailedUploadIsLoggedAndKeepsTheRowUntilTheNextStart()
         Dim strHome As String
-        Using ahApp As New AppHost(Sub(s) s.CleartextConnectionString = ConnectionString(intPort))
-            strHome = ahApp.DataHome
-            MoveOnce(ahApp, "TAG-KEPT")
-            AppHost.WaitFor(Function() File.ReadAllText(Path.Combine(strHome, "DalraDor", "application.log")).Contains("Upload threw an error."))
-            Assert.Equal(1, LocalRows(ahApp))
+        Dim intPort As Integer
+        Using siFirst As New StandIn()
+            intPort = siFirst.Port
+            Using ahApp As New AppHost(Sub(s) s.CleartextConnectionString = ConnectionString(intPort))
+                strHome = ahApp.DataHome
+                MoveOnce(ahApp, "TAG-SENT")
+                AppHost.WaitFor(Function() LocalRows(ahApp) = 0)
+                ' The server goes away under the client's pooled connection.
+                siFirst.Dispose()
+                MoveOnce(ahApp, "TAG-KEPT")
+                Dim fnLog As Func(Of String) = Function() File.ReadAllText(Path.Combine(strHome, "DalraDor", "application.log"))
+                AppHost.WaitFor(Function() fnLog().Contains("Upload threw an error."))
+                ' The whole report is logged, though the SqlException's inner exception was never thrown.
+                Assert.Contains("Exception type: SqlException", fnLog())
+                Assert.DoesNotContain("NullReferenceException", fnLog())
+                Assert.Equal(1, LocalRows(ahApp))
+            End Using
         End Using
 
         ' A new start is a new process, with none of the client's memory of the failed server.

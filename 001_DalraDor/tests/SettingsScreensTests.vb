@@ -287,15 +287,13 @@ Public Class SettingsScreensTests
             Assert.Equal(1, fnRows())
 
             Dim frmRfid As frmRfidEmulator = AppHost.OpenForm(Of frmRfidEmulator)()
-            AppHost.OnUi(frmRfid, Sub()
-                                      frmRfid.txtTagID.Text = "TAG1"
-                                      frmRfid.butSend.PerformClick()
-                                  End Sub)
+            Dim fnSend As Action(Of String) = Sub(strTag) AppHost.OnUi(frmRfid, Sub()
+                                                                                   frmRfid.txtTagID.Text = strTag
+                                                                                   frmRfid.butSend.PerformClick()
+                                                                               End Sub)
+            fnSend("TAG1")
             AppHost.WaitFor(Function() fnRows() = 2)
-            AppHost.OnUi(frmRfid, Sub()
-                                      frmRfid.txtTagID.Text = ""
-                                      frmRfid.butSend.PerformClick()
-                                  End Sub)
+            fnSend("")
             AppHost.WaitFor(Function() fnRows() = 1)
 
             AppHost.OnUi(frmCal, Sub()
@@ -305,6 +303,9 @@ Public Class SettingsScreensTests
             Assert.Equal(-45, DeviceManager.RfidDevice.Threshold)
             AppHost.OnUi(frmCal, Sub() frmCal.butOk.PerformClick())
             Assert.Equal(-45, clsSettings.LoadSettings().RfidThreshold)
+            ' The closed page's tag list no longer hears the reader, so tags reach the Tag panel.
+            fnSend("TAG2")
+            AppHost.WaitFor(Function() DeviceManager.Tag = "TAG2")
 
             frmCal = ahApp.OpenSettingsPage(Of frmRfidCal)(Function(m) m.mnuSettingsRfidCal)
             AppHost.OnUi(frmCal, Sub()
@@ -313,6 +314,8 @@ Public Class SettingsScreensTests
                                      frmCal.butCancel.PerformClick()
                                  End Sub)
             Assert.Equal(-45, DeviceManager.RfidDevice.Threshold)
+            fnSend("TAG3")
+            AppHost.WaitFor(Function() DeviceManager.Tag = "TAG3")
         End Using
     End Sub
 End Class
