@@ -272,7 +272,7 @@ Public Class AnalogInputHardware
     ''' </summary>
     Private Function VoltageToDistance(dblVoltage As Double) As Double
         If (m_blnCalibrateFarValid AndAlso m_blnCalibrateNearValid AndAlso Math.Abs(m_dblCalibrateFarValue - m_dblCalibrateNearValue) > 0.1) Then
-            Dim dblVoltageRange As Double = m_dblValue - m_dblCalibrateNearValue
+            Dim dblVoltageRange As Double = dblVoltage - m_dblCalibrateNearValue
             Dim dblCalibrateRange As Double = m_dblCalibrateFarValue - m_dblCalibrateNearValue
             Dim dblUnitRange As Double = dblVoltageRange / dblCalibrateRange
             Dim dblDistanceRange As Double = m_dblCalibrateFarDistance - m_dblCalibrateNearDistance

@@ -41,14 +41,16 @@ Public Class BarcodeReaderNetwork
   ''' </summary>
   Public Overrides Sub Open()
 
-    'If necessary, create a network client
+    ' A connection from an earlier Open is released first.
+    Close()
+    'Create a network client
     m_tcNetworkClient = New TcpClient(AddressFamily.InterNetwork)
     'Now, connect to the client host
     m_tcNetworkClient.Connect(NetworkAddress, TCP_PORT)
     'Get the network stream
     m_nsNetworkStream = m_tcNetworkClient.GetStream()
-    'Begin read
-    m_nsNetworkStream.BeginRead(m_abytData, 0, BUFFER_SIZE, AddressOf DataCallback, Nothing)
+    'Begin read; the stream rides along so the callback can tell whether it is still the open one
+    m_nsNetworkStream.BeginRead(m_abytData, 0, BUFFER_SIZE, AddressOf DataCallback, m_nsNetworkStream)
   End Sub
 
   ''' <summary>
@@ -57,17 +59,19 @@ Public Class BarcodeReaderNetwork
   Public Overrides Sub Close()
 
     'Close and dispose of the network stream
-    If (m_nsNetworkStream Is Nothing = False) Then
+    Dim nsStream As NetworkStream = m_nsNetworkStream
+    If (nsStream Is Nothing = False) Then
+      ' Cleared before the stream closes, so the read that the close ends knows it was closed on
+      ' purpose.
+      m_nsNetworkStream = Nothing
       Try
-        m_nsNetworkStream.Close()
-        m_nsNetworkStream.Dispose()
+        nsStream.Close()
+        nsStream.Dispose()
       Catch ex As Exception
         '
         'Ignore exceptions
         '
       End Try
-      'Clear the Network Stream variable
-      m_nsNetworkStream = Nothing
     End If
 
     'If necessary, close the connection to the host
@@ -88,18 +92,21 @@ Public Class BarcodeReaderNetwork
 #Region "Private Methods"
   Private Sub DataCallback(ar As IAsyncResult)
     Dim intNumBytes As Integer
+    Dim nsStream As NetworkStream = DirectCast(ar.AsyncState, NetworkStream)
 
     Try
       'Data was received
-      intNumBytes = m_nsNetworkStream.EndRead(ar)
+      intNumBytes = nsStream.EndRead(ar)
       ' Zero bytes means the host closed the connection. The reader is closed before listeners are
-      ' told.
+      ' told. A read ended by Close, whose stream is no longer the open one, is no disconnection.
       If intNumBytes = 0 Then
+        If nsStream IsNot m_nsNetworkStream Then Exit Sub
         Close()
         OnDeviceDisconnected()
         Exit Sub
       End If
     Catch ex As Exception
+      If nsStream IsNot m_nsNetworkStream Then Exit Sub
       'Close the device
       Close()
       OnDeviceDisconnected()
@@ -115,8 +122,14 @@ Public Class BarcodeReaderNetwork
       '
     End Try
 
-    'Begin another read on the network stream
-    m_nsNetworkStream.BeginRead(m_abytData, 0, BUFFER_SIZE, AddressOf DataCallback, Nothing)
+    'Begin another read on the network stream; Close may have run meanwhile on another thread
+    Try
+      nsStream.BeginRead(m_abytData, 0, BUFFER_SIZE, AddressOf DataCallback, nsStream)
+    Catch ex As Exception
+      If nsStream IsNot m_nsNetworkStream Then Exit Sub
+      Close()
+      OnDeviceDisconnected()
+    End Try
   End Sub
 
 #End Region

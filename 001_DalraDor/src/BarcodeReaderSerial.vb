@@ -67,8 +67,10 @@ Public Class BarcodeReaderSerial
       If (m_eException Is Nothing = False) Then
         'An exception occurred, throw it
         Dim eException As Exception = m_eException
-        ' Cleared so the same exception is not thrown again.
+        ' Cleared so the same exception is not thrown again, and the thread, which has ended, so
+        ' that a later Open tries again.
         m_eException = Nothing
+        m_tReaderThread = Nothing
         Throw eException
       End If
     End If

@@ -27,7 +27,7 @@ Partial Public Class ForkHeightMeter
   End Property
 
   Private m_cBackColor As Color = SystemColors.Control
-  <DefaultValue(GetType(SystemColors), "Control")> _
+  <DefaultValue(GetType(Color), "Control")> _
   Public Overrides Property BackColor() As Color
     Get
       Return m_cBackColor
@@ -98,7 +98,8 @@ Partial Public Class ForkHeightMeter
         m_bmpBackBuffer.Dispose()
         m_bmpBackBuffer = Nothing
       End If
-      m_bmpBackBuffer = New Bitmap(ClientSize.Width, ClientSize.Height)
+      ' A Bitmap cannot have a zero width or height, so a control sized to nothing has no buffer.
+      If ClientSize.Width > 0 AndAlso ClientSize.Height > 0 Then m_bmpBackBuffer = New Bitmap(ClientSize.Width, ClientSize.Height)
     End SyncLock
 
     RedrawBackBuffer()

@@ -60,7 +60,8 @@ Public Class LocationDisplay
         m_bmpBackBuffer.Dispose()
         m_bmpBackBuffer = Nothing
       End If
-      m_bmpBackBuffer = New Bitmap(ClientSize.Width, ClientSize.Height)
+      ' A Bitmap cannot have a zero width or height, so a control sized to nothing has no buffer.
+      If ClientSize.Width > 0 AndAlso ClientSize.Height > 0 Then m_bmpBackBuffer = New Bitmap(ClientSize.Width, ClientSize.Height)
     End SyncLock
 
     RedrawBackBuffer()

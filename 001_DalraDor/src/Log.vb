@@ -40,7 +40,7 @@ Public NotInheritable Class Log
                   <CallerFilePath> Optional strFilePath As String = Nothing,
                  <CallerLineNumber> Optional intLineNumber As Integer = 0,
                  <CallerMemberName> Optional strMemberName As String = Nothing)
-  If Settings Is Nothing OrElse Settings.LogLevel < LogLevel.Exception Then Exit Sub
+  If Settings Is Nothing OrElse Settings.LogLevel < LogLevel.Trace Then Exit Sub
 
   WriteLog(strFilePath, intLineNumber, strMemberName, "TraceException", strText & vbNewLine & CompileExceptionReport(ex))
  End Sub
@@ -73,12 +73,15 @@ Public NotInheritable Class Log
  End Sub
 
  Private Shared Sub WriteLog(strFilePath As String, intLineNumber As Integer, strMemberName As String, strLogLevel As String, strText As String)
-  ' Writes a header once per run so that separate runs stand apart in the appended file.
-  If Not m_blnNotFirstMessage Then
-   m_blnNotFirstMessage = True
+  ' Writes a header once per run so that separate runs stand apart in the appended file. The flag
+  ' is tested and set under the file lock, so two first messages write one header.
+  SyncLock m_objSyncObject
+   If Not m_blnNotFirstMessage Then
+    m_blnNotFirstMessage = True
 
-   AppendLogFile(vbNewLine & vbNewLine & vbNewLine & "*** LOG BEGIN: App version = " & Assembly.GetExecutingAssembly.GetName.Version.ToString)
-  End If
+    AppendLogFile(vbNewLine & vbNewLine & vbNewLine & "*** LOG BEGIN: App version = " & Assembly.GetExecutingAssembly.GetName.Version.ToString)
+   End If
+  End SyncLock
 
   Dim strSource As String
   Dim strThread As String

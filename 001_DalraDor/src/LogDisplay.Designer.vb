@@ -7,7 +7,7 @@ Partial Public Class LogDisplay
 
         If disposing Then
             SyncLock Me
-                m_bBackBuffer.Dispose()
+                If m_bBackBuffer IsNot Nothing Then m_bBackBuffer.Dispose()
                 m_bBackBuffer = Nothing
             End SyncLock
         End If

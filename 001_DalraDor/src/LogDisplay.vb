@@ -13,8 +13,8 @@ Partial Public Class LogDisplay
 
         InitializeComponent()
 
-        ' Create buffered graphics
-        m_bBackBuffer = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, Imaging.PixelFormat.Format32bppArgb)
+        ' Create buffered graphics, unless setting the size in InitializeComponent already did
+        If m_bBackBuffer Is Nothing Then m_bBackBuffer = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, Imaging.PixelFormat.Format32bppArgb)
 
     End Sub
 
@@ -28,7 +28,8 @@ Partial Public Class LogDisplay
                 m_bBackBuffer.Dispose()
                 m_bBackBuffer = Nothing
             End If
-            m_bBackBuffer = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, Imaging.PixelFormat.Format32bppArgb)
+            ' A Bitmap cannot have a zero width or height, so an empty client area has no buffer.
+            If Me.ClientRectangle.Width > 0 AndAlso Me.ClientRectangle.Height > 0 Then m_bBackBuffer = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, Imaging.PixelFormat.Format32bppArgb)
         End SyncLock
 
         UpdateBackBuffer()
@@ -66,7 +67,8 @@ Partial Public Class LogDisplay
         ' If the font is taller than the client, nothing is kept, including the new line.
         Dim intDisplayLines As Integer = Int(CSng(Me.ClientRectangle.Height) / Me.Font.Height)
 
-        SyncLock m_lstLogLineBuffer
+        ' The same lock as UpdateBackBuffer, so the list never shrinks while it is drawn.
+        SyncLock Me
 
             m_lstLogLineBuffer.Add(strLine)
 

@@ -105,10 +105,11 @@ Public Class RfidFX7500
 	End Sub
 
 	Public Sub Close() Implements IRfidReader.Close
-		If (m_rrReader IsNot Nothing) AndAlso (m_rrReader.IsConnected) Then
+		' A reader that dropped or never connected is let go too, so a later Open connects anew.
+		If (m_rrReader IsNot Nothing) Then
 			Log.LogTrace("Stopping inventory on FX7500 RFiD reader")
-			' Failures here are ignored so the handlers are still removed and the reader is
-			' still disconnected.
+			' Failures here, as on a reader that is no longer connected, are ignored so the
+			' handlers are still removed and the reader is still disconnected.
 			Try
 				m_rrReader.Actions.Inventory.Stop()
 				m_rrReader.Events.AttachTagDataWithReadEvent = False
@@ -274,6 +275,7 @@ Public Class RfidFX7500
 		If Not Me.m_blnDisposed Then
 			If disposing Then
 				Close()
+				m_tTagTimer.Dispose()
 			End If
 
 		End If

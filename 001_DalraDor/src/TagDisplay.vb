@@ -67,7 +67,8 @@ Public Class TagDisplay
         m_bmpBackBuffer.Dispose()
         m_bmpBackBuffer = Nothing
       End If
-      m_bmpBackBuffer = New Bitmap(ClientSize.Width, ClientSize.Height)
+      ' A Bitmap cannot have a zero width or height, so a control sized to nothing has no buffer.
+      If ClientSize.Width > 0 AndAlso ClientSize.Height > 0 Then m_bmpBackBuffer = New Bitmap(ClientSize.Width, ClientSize.Height)
     End SyncLock
 
     RedrawBackBuffer()
@@ -81,8 +82,10 @@ Public Class TagDisplay
       End If
     End SyncLock
 
-    ' Clearing the WithEvents field unhooks the device manager handlers after disposal.
+    ' Clearing the WithEvents fields unhooks the device manager and messenger handlers after
+    ' disposal.
     m_dmDevices = Nothing
+    m_amMessenger = Nothing
   End Sub
 
   Private Sub m_dmDevices_RfidDeviceStatusChanged(ByVal sender As Object, ByVal e As DeviceStatusChangedEventArgs) Handles m_dmDevices.RfidDeviceStatusChanged

@@ -183,13 +183,13 @@ Public Class clsDataStore
 
                     ' Delete existing entries
                     strSQL = "DELETE FROM [StillageName];"
-                    Using cmdDelete As New SqlCeCommand(strSQL, cnConnection)
+                    Using cmdDelete As New SqlCeCommand(strSQL, cnConnection, tTransaction)
                         cmdDelete.ExecuteNonQuery()
                     End Using
 
                     ' Insert new entries
                     strSQL = "INSERT INTO [StillageName] ([RFID], [Name]) VALUES (@RFID, @Name);"
-                    Using cmdInsert As New SqlCeCommand(strSQL, cnConnection)
+                    Using cmdInsert As New SqlCeCommand(strSQL, cnConnection, tTransaction)
                         cmdInsert.Parameters.Add("@RFID", SqlDbType.NVarChar, 50)
                         cmdInsert.Parameters.Add("@Name", SqlDbType.NVarChar, 50)
 

@@ -131,8 +131,8 @@ Public Class clsDeviceManager
 
 
 	''' <summary>
-	''' Every reading from an open device counts as valid. Only a close or a disconnect marks the
-	''' height invalid.
+	''' Every reading from an open device counts as valid. Only a close, a disconnect or a failed
+	''' open marks the height invalid.
 	''' </summary>
 	Private Sub m_aiAnalogInput_DistanceReceived(ByVal sender As Object, ByVal e As DistanceReceivedEventArgs) Handles m_aiAnalogInput.DistanceReceived
 		' Set the height data.
@@ -438,6 +438,9 @@ Public Class clsDeviceManager
 				End Try
 			Catch ex As Exception
 				Log.LogTraceException("Error opening analog input device", ex)
+
+				' The reading taken before the open came from no device, so the height is invalid.
+				SetHeightData(0.0, False, False)
 
 				' Dispose of the object.
 				If (aiAnalog IsNot Nothing AndAlso TypeOf aiAnalog Is IDisposable) Then DirectCast(aiAnalog, IDisposable).Dispose()

@@ -137,7 +137,7 @@ Public Class clsRfidFX7500
     ''' Closes the RFID reader.
     ''' </summary>
     Public Sub Close() Implements IRfidReader.Close
-        'if the reader is connected, disconnect, stop reading, and set the reader to nothing
+        'if the reader is connected, disconnect and stop reading; then set the reader to nothing
         If m_rrReader IsNot Nothing AndAlso m_rrReader.IsConnected = True Then
             ' Shutdown runs in the reverse order of Open.
             m_rrReader.Actions.Inventory.Stop()
@@ -145,9 +145,10 @@ Public Class clsRfidFX7500
 
             RemoveHandler m_rrReader.Events.ReadNotify, AddressOf OnRead
             m_rrReader.Disconnect()
-
-            m_rrReader = Nothing
         End If
+
+        ' A reader that dropped or never connected is let go too, so a later Open connects anew.
+        m_rrReader = Nothing
     End Sub
 
 #End Region
@@ -314,6 +315,7 @@ Public Class clsRfidFX7500
             If disposing Then
                 'dispose of class items
                 Close()
+                m_tTagTimer.Dispose()
             End If
         End If
 

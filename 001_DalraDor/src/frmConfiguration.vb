@@ -85,9 +85,9 @@ Public Class frmConfiguration
 
     Private Sub cmbDatastore_DropDown(sender As Object, e As EventArgs) Handles cmbDatastore.DropDown
 
-        ' No query is made until server, login and password all have text, or while the list is
-        ' still current for this server.
-        If cmbServer.Text.Length = 0 OrElse txtUsername.Text.Length = 0 OrElse txtPassword.Text.Length = 0 OrElse m_blnDatastoresValid Then
+        ' No query is made until the server has text, and under SQL Server authentication the login
+        ' and password too, or while the list is still current for this server.
+        If cmbServer.Text.Length = 0 OrElse (cmbAuthentication.SelectedIndex = 1 AndAlso (txtUsername.Text.Length = 0 OrElse txtPassword.Text.Length = 0)) OrElse m_blnDatastoresValid Then
 
             Exit Sub
 

@@ -19,6 +19,13 @@ Public Class frmHeightCal
     End Sub
 
 
+    Private Sub frmHeightCal_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        ' Clearing the WithEvents field unhooks the handler, so the shared device stops feeding the
+        ' closed form.
+        m_aiAnalogInput = Nothing
+    End Sub
+
+
     Private Sub butCancel_Click(sender As System.Object, e As System.EventArgs) Handles butCancel.Click
         ' are we sure we want to abort the calibration?
         If wWizard.SelectedPage Is wpError OrElse MsgBox("Are you sure you want to cancel height sensor calibration?", MsgBoxStyle.YesNo, "Calibration") = MsgBoxResult.Yes Then

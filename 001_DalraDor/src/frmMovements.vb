@@ -183,7 +183,7 @@ Public Class frmMovements
             End If
 
         Catch ex As Exception
-
+            Log.LogException("Error setting the movement status", ex)
         End Try
 
     End Sub

@@ -150,7 +150,8 @@ Module modCsv
 
         If blnContainsHeader Then
             'first line is the header
-            Dim strLine As String = sr.ReadLine()
+            ' An empty stream has no line at all, and reads as an empty header.
+            Dim strLine As String = If(sr.ReadLine(), "")
             lstColumnName = ParseCsvLine(strLine)
 
             For Each cColumn As String In lstColumnName
@@ -166,6 +167,10 @@ Module modCsv
 
             'Get next line and parse
             Dim strLine As String = sr.ReadLine()
+            ' While a quote is open the field goes on over the line break, as WriteCsv writes it.
+            While strLine.Split(ControlChars.Quote).Length Mod 2 = 0 AndAlso Not sr.EndOfStream
+                strLine &= vbCrLf & sr.ReadLine()
+            End While
             ' Blank lines are skipped and add no row.
             If strLine.Length > 0 Then
                 Dim lstCurrentLine As List(Of String) = ParseCsvLine(strLine)

@@ -115,6 +115,7 @@ Public Class ucTagDisplay
 
             For Each ucControl As TagDisplay In lstTemp
                 flpItems.Controls.Remove(ucControl)
+                ucControl.Dispose()
             Next
         End If
     End Sub
@@ -396,7 +397,7 @@ Public Class ucTagDisplay
                 End Using
                 'Dark green (to maximum width)
                 Using sbBrush As New SolidBrush(Color.DarkGreen)
-                    rRectangle = New RectangleF(rRect.X + sngWidth, rRect.Y, rRect.Width - sngThresholdWidth, rRect.Height)
+                    rRectangle = New RectangleF(rRect.X + sngWidth, rRect.Y, rRect.Width - sngWidth, rRect.Height)
                     gCanvas.FillRectangle(sbBrush, rRectangle)
                 End Using
             End If

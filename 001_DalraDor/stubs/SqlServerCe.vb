@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server Compact (System.Data.SqlServerCe), which can't be had here. It holds only
 ' the members clsDataStore calls and hands the work on to SQLite through Mono.Data.Sqlite. The few
-' SQL Server Compact forms that clsDataStore's SQL uses are turned into SQLite's.
+' SQL Server Compact forms that clsDataStore's SQL uses are turned into SQLite's. As in SQL Server
+' Compact, a transaction holds only the commands given it; any other command runs in autocommit mode.
 Imports System.Data.Common
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -60,7 +61,7 @@ Namespace System.Data.SqlServerCe
         End Sub
 
         Public Function BeginTransaction() As SqlCeTransaction
-            Return New SqlCeTransaction(Connection.BeginTransaction())
+            Return New SqlCeTransaction(Connection.ConnectionString)
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -68,13 +69,20 @@ Namespace System.Data.SqlServerCe
         End Sub
     End Class
 
+    ''' <summary>
+    ''' Runs on a connection of its own to the same file, so that commands not given it stay outside.
+    ''' </summary>
     Public Class SqlCeTransaction
         Implements IDisposable
 
+        Friend ReadOnly Connection As SqliteConnection
         Private m_stTransaction As SqliteTransaction
 
-        Friend Sub New(stTransaction As SqliteTransaction)
-            m_stTransaction = stTransaction
+        Friend Sub New(strConnectionString As String)
+            Connection = New SqliteConnection(strConnectionString)
+            Connection.Open()
+            ' Deferred: the file is locked from the transaction's first write on, not before.
+            m_stTransaction = Connection.BeginTransaction(IsolationLevel.ReadCommitted)
         End Sub
 
         Public Sub Commit()
@@ -87,6 +95,7 @@ Namespace System.Data.SqlServerCe
 
         Public Sub Dispose() Implements IDisposable.Dispose
             m_stTransaction.Dispose()
+            Connection.Dispose()
         End Sub
     End Class
 
@@ -136,6 +145,12 @@ Namespace System.Data.SqlServerCe
         Public Sub New(strSQL As String, sccConnection As SqlCeConnection)
             Command = New SqliteCommand(ToSqlite(strSQL), sccConnection.Connection)
             m_spcParameters = New SqlCeParameterCollection(Command)
+        End Sub
+
+        ''' <summary>A command given a transaction runs on the transaction's connection.</summary>
+        Public Sub New(strSQL As String, sccConnection As SqlCeConnection, sctTransaction As SqlCeTransaction)
+            Me.New(strSQL, sccConnection)
+            Command.Connection = sctTransaction.Connection
         End Sub
 
         Public ReadOnly Property Parameters As SqlCeParameterCollection

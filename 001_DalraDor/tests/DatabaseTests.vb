@@ -170,6 +170,24 @@ Public Class DatabaseTests
                 Assert.Equal({"master", "Tracking"}, astrItems)
                 ' Mono has no server enumeration; the error is caught and the list stays empty.
                 Assert.Equal(0, AppHost.OnUi(frmConfig, Function() frmConfig.cmbServer.Items.Count))
+
+                ' Windows authentication needs no login or password: the list is asked for at once.
+                Dim tlListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+                tlListener.Start()
+                Try
+                    Dim tAccept As Task(Of Net.Sockets.TcpClient) = tlListener.AcceptTcpClientAsync()
+                    tAccept.ContinueWith(Sub(t) t.Result.Close())
+                    AppHost.OnUi(frmConfig, Sub()
+                                                frmConfig.cmbAuthentication.SelectedIndex = 0
+                                                frmConfig.txtUsername.Text = ""
+                                                frmConfig.txtPassword.Text = ""
+                                                frmConfig.cmbServer.Text = "127.0.0.1," & DirectCast(tlListener.LocalEndpoint, Net.IPEndPoint).Port
+                                                AppHost.Raise(frmConfig.cmbDatastore, "OnDropDown", EventArgs.Empty)
+                                            End Sub)
+                    Assert.True(tAccept.IsCompleted)
+                Finally
+                    tlListener.Stop()
+                End Try
             End Using
         End Using
     End Sub

@@ -106,6 +106,41 @@ Public Class DeviceTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub NetworkBarcodeReaderClosedByItsUserReportsNoDisconnection()
+        AppHost.UseFreshDataHome()
+        Settings = New clsSettings
+        Dim tlListener As New TcpListener(IPAddress.Loopback, 51236)
+        tlListener.Start()
+        Try
+            Using brReader As New BarcodeReaderNetwork(IPAddress.Loopback)
+                Dim intDisconnections As Integer
+                Dim intCaptures As Integer
+                AddHandler brReader.DeviceDisconnected, Sub(s, e) intDisconnections += 1
+                ' Closed from a capture handler, while the read callback is still running.
+                AddHandler brReader.Capture, Sub(s, e)
+                                                 intCaptures += 1
+                                                 brReader.Close()
+                                             End Sub
+                brReader.Open()
+                Dim tcPeer As TcpClient = Accept(tlListener)
+                Send(tcPeer, "R01A1,[(600,480)(600,540)(680,540)(680,480)]" & vbCr)
+                AppHost.WaitFor(Function() intCaptures = 1)
+
+                ' Opened again, then closed with a read pending.
+                brReader.Open()
+                Dim tcSecond As TcpClient = Accept(tlListener)
+                brReader.Close()
+                Thread.Sleep(500)
+                Assert.Equal(0, intDisconnections)
+                tcPeer.Close()
+                tcSecond.Close()
+            End Using
+        Finally
+            tlListener.Stop()
+        End Try
+    End Sub
+
     Private Shared Function StartSocat(strFolder As String) As Process
         Dim psInfo As New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0}/ttyScanner pty,raw,echo=0,link={0}/ttyFar", strFolder))
         psInfo.UseShellExecute = False
@@ -149,6 +184,53 @@ Public Class DeviceTests
         Finally
             If Not pSocat.HasExited Then pSocat.Kill()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub SerialBarcodeReaderThatFailedToOpenOpensOnTheNextTry()
+        AppHost.UseFreshDataHome()
+        Settings = New clsSettings
+        Dim strFolder As String = Path.Combine(Path.GetTempPath(), "dalrador-tests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        Using brReader As New BarcodeReaderSerial(Path.Combine(strFolder, "ttyScanner"))
+            Dim strLocation As String = Nothing
+            AddHandler brReader.Capture, Sub(s, e) strLocation = e.CenterBarcode.Barcode
+            Assert.ThrowsAny(Of Exception)(Sub() brReader.Open())
+            Dim pSocat As Process = StartSocat(strFolder)
+            Try
+                brReader.Open()
+                WriteTty(Path.Combine(strFolder, "ttyFar"), "R05E5,[(600,480)(600,540)(680,540)(680,480)]" & vbCr)
+                AppHost.WaitFor(Function() strLocation = "R05E5")
+            Finally
+                brReader.Close()
+                pSocat.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Fx7500ReaderThatFailedToConnectOrDroppedConnectsOnTheNextOpen()
+        AppHost.UseFreshDataHome()
+        Settings = New clsSettings
+        Dim tlListener As New TcpListener(IPAddress.Loopback, 5084)
+        Using rrReader As New RfidFX7500("127.0.0.1")
+            Dim intDisconnections As Integer
+            AddHandler rrReader.DeviceDisconnected, Sub(s, e) intDisconnections += 1
+            Assert.ThrowsAny(Of Exception)(Sub() rrReader.Open())
+            rrReader.Close()
+            tlListener.Start()
+            Try
+                rrReader.Open()
+                Dim tcPeer As TcpClient = Accept(tlListener)
+                ' The reader goes away, and is there again for the next Open.
+                tcPeer.Close()
+                AppHost.WaitFor(Function() intDisconnections = 1)
+                rrReader.Open()
+                Accept(tlListener).Close()
+            Finally
+                tlListener.Stop()
+            End Try
+        End Using
     End Sub
 
     <Fact>
@@ -206,14 +288,18 @@ Public Class DeviceTests
     <Fact>
     Public Sub DataqInputGivesCalibratedHeightsAndIsReopenedWhenTheDeviceReturns()
         Dim strDevice As String = Path.Combine(AppHost.UseFreshDataHome(), "dataq")
-        File.WriteAllText(strDevice, "")
         Environment.SetEnvironmentVariable("DATAQ_DEVICE_FILE", strDevice)
         Try
             Using dmDevices As clsDeviceManager = StartDevices(Sub(s)
                                                                    s.HeightMeasureDevice = clsSettings.HeightMeasureDeviceTypeEnum.Hardware
                                                                    s.HeightSensorCalibration = "0.5,1,4,8"
                                                                End Sub)
-                AppHost.WaitFor(Function() dmDevices.AnalogDevice IsNot Nothing)
+                ' Not plugged in: no device, and no height from it.
+                Thread.Sleep(1500)
+                Assert.Null(dmDevices.AnalogDevice)
+                Assert.False(dmDevices.HeightValid)
+                File.WriteAllText(strDevice, "")
+                AppHost.WaitFor(Function() dmDevices.AnalogDevice IsNot Nothing, 12)
                 File.AppendAllText(strDevice, "4.0" & vbLf)
                 AppHost.WaitFor(Function() dmDevices.HeightValid AndAlso Math.Abs(dmDevices.Height - 2D) < 0.0001D)
                 Assert.True(dmDevices.HeightCalibrated)

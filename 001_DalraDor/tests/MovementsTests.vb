@@ -82,6 +82,16 @@ Public Class MovementsTests
                                       frmRfid.butSend.PerformClick()
                                   End Sub)
             AppHost.WaitFor(Function() DeviceManager.Tag Is Nothing)
+
+            ' The panels take being sized to nothing, as in a minimised window, and back.
+            Dim frmPage As frmMovements = ahApp.Movements
+            AppHost.OnUi(frmPage, Sub()
+                                      For Each ctlPanel As Control In {frmPage.hdHeight, frmPage.ldLocation, frmPage.tdTag}
+                                          Dim szPanel As Drawing.Size = ctlPanel.Size
+                                          ctlPanel.Size = Drawing.Size.Empty
+                                          ctlPanel.Size = szPanel
+                                      Next
+                                  End Sub)
         End Using
     End Sub
 

@@ -127,6 +127,8 @@ Public Class SettingsScreensTests
             Assert.Contains("does not contain column ""Name""", Import(ahApp, "RFID,Label" & vbCrLf & "AB12CD,X"))
             Assert.StartsWith("Failed to read/parse CSV file.", Import(ahApp, "Name,RFID" & vbCrLf & "X,AB12CD" & vbCrLf & "Y"))
             Assert.StartsWith("Failed to read/parse CSV file.", Import(ahApp, Nothing))
+            ' Two rows that normalise to one tag fail the store, which then keeps the old list.
+            Assert.StartsWith("Failed to import stillages.", Import(ahApp, "RFID,Name" & vbCrLf & "AB12CD,X" & vbCrLf & "ab-12cd,Y"))
             Assert.Equal("Cage 3", DataStore.GetStillageName("AB12CD"))
             Assert.Equal(2, intRedraws)
         End Using
@@ -140,6 +142,16 @@ Public Class SettingsScreensTests
         Assert.Equal(2, dtTable.Rows.Count)
         Assert.Equal({"x, y", "say ""hi""", ""}, dtTable.Rows(0).ItemArray.Select(Function(o) o.ToString()))
         Assert.Equal({"p", "q", "extra"}, dtTable.Rows(1).ItemArray.Select(Function(o) o.ToString()))
+
+        ' A field written over two lines reads back whole.
+        Dim strFile As String = Path.Combine(AppHost.UseFreshDataHome(), "names.csv")
+        dtTable.Rows(0)(1) = "two" & vbCrLf & "lines, ""quoted"""
+        modCsv.WriteCsv(strFile, True, dtTable)
+        Using fsFile As New FileStream(strFile, FileMode.Open, FileAccess.Read)
+            Dim dtRead As DataTable = modCsv.ReadCsv(fsFile, True)
+            Assert.Equal(2, dtRead.Rows.Count)
+            Assert.Equal(dtTable.Rows(0)(1), dtRead.Rows(0)(1))
+        End Using
     End Sub
 
     <Fact>
@@ -220,6 +232,8 @@ Public Class SettingsScreensTests
             Assert.Equal("0.5,1,4,8", clsSettings.LoadSettings().HeightSensorCalibration)
             SetVoltage(40)
             AppHost.WaitFor(Function() DeviceManager.HeightCalibrated AndAlso DeviceManager.Height = 2D)
+            ' The closed wizard no longer hears the sensor.
+            Assert.Equal(1.0, frmCal.mMeterLow.Value)
         End Using
     End Sub
 
@@ -293,8 +307,11 @@ Public Class SettingsScreensTests
                                                                                End Sub)
             fnSend("TAG1")
             AppHost.WaitFor(Function() fnRows() = 2)
+            Dim ctlRow As Control = AppHost.OnUi(frmCal, Function() AppHost.Find(Of FlowLayoutPanel)(frmCal.tdDisplay, "flpItems").Controls(1))
             fnSend("")
             AppHost.WaitFor(Function() fnRows() = 1)
+            ' The row of a tag gone from range is released, not just taken off the list.
+            Assert.True(ctlRow.IsDisposed)
 
             AppHost.OnUi(frmCal, Sub()
                                      frmCal.tbThreshold.Value = -45
