@@ -108,8 +108,6 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub NetworkBarcodeReaderClosedByItsUserReportsNoDisconnection()
-        AppHost.UseFreshDataHome()
-        Settings = New clsSettings
         Dim tlListener As New TcpListener(IPAddress.Loopback, 51236)
         tlListener.Start()
         Try
@@ -188,8 +186,6 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub SerialBarcodeReaderThatFailedToOpenOpensOnTheNextTry()
-        AppHost.UseFreshDataHome()
-        Settings = New clsSettings
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), "dalrador-tests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(strFolder)
         Using brReader As New BarcodeReaderSerial(Path.Combine(strFolder, "ttyScanner"))
@@ -210,8 +206,6 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub Fx7500ReaderThatFailedToConnectOrDroppedConnectsOnTheNextOpen()
-        AppHost.UseFreshDataHome()
-        Settings = New clsSettings
         Dim tlListener As New TcpListener(IPAddress.Loopback, 5084)
         Using rrReader As New RfidFX7500("127.0.0.1")
             Dim intDisconnections As Integer
