@@ -23,7 +23,7 @@ Public Class frmConfiguration
     ''' Combos must be filled before LoadSettings, because the DropDownList combos can only show a
     ''' loaded value that is already one of their items.
     ''' </summary>
-    Private Sub frmSettings_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmConfiguration_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     
         PopulateCombos()
         LoadSettings()

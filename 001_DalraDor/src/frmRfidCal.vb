@@ -3,7 +3,7 @@ Public Class frmRfidCal
     Private m_rrRfid As IRfidReader
     Private m_intOldThreshold As Integer
 
-    Private Sub frmBarcodeCal_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmRfidCal_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         m_rrRfid = DeviceManager.RfidDevice
         ' Setting Value here does not raise Scroll, so the reader's threshold is not pushed on
         ' load. A stored value outside the slider's -100 to 0 range throws.

@@ -61,7 +61,7 @@ Public Class ucBarcodePositioning
         End Set
     End Property
 
-    Private Sub ucBarcodeDisplay_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub ucBarcodePositioning_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Turn on manual painting
         Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.ResizeRedraw Or ControlStyles.AllPaintingInWmPaint, True)
     End Sub
