@@ -194,10 +194,7 @@ Public NotInheritable Class Log
  ''' </summary>
  Private Shared Sub AppendLogFile(strLine As String)
   SyncLock m_objSyncObject
-   Dim sw As StreamWriter
-
-   sw = New StreamWriter(Path.Combine(clsSettings.SettingsPath, "application.log"), True)
-   Using sw
+   Using sw As New StreamWriter(Path.Combine(clsSettings.SettingsPath, "application.log"), True)
     sw.WriteLine(strLine)
    End Using
   End SyncLock

@@ -146,12 +146,11 @@ Public Class clsDataStore
             Using cnConnection As New SqlCeConnection(ConnectionString)
                 cnConnection.Open()
 
-                Dim strSQL As String, cmdSelect As SqlCeCommand
+                Dim strSQL As String
 
                 strSQL = "SELECT [EntryID] FROM [Movements] WHERE [Active] = 1;"
 
-                cmdSelect = New SqlCeCommand(strSQL, cnConnection)
-                Using cmdSelect
+                Using cmdSelect As New SqlCeCommand(strSQL, cnConnection)
                 Using rdrSelect As SqlCeDataReader = cmdSelect.ExecuteReader()
                     ' Only the first row is read. StartMove keeps at most one active row, so there
                     ' is no other to find. With no active row, the ID stays -1.
