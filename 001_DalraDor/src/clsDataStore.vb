@@ -167,7 +167,7 @@ Public Class clsDataStore
     End Sub
 #End Region
 
-#Region "Types"
+#Region "Stillage names"
 
     Public Sub StoreStillageNames(dtStillageNames As DataTable)
         Using cnConnection As New SqlCeConnection(ConnectionString)
