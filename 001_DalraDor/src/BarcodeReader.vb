@@ -14,8 +14,8 @@ Public MustInherit Class BarcodeReader
   ''' Sensor size used to map pixel coordinates to the range -1..1 (x 0 becomes -1, 640 becomes 0,
   ''' 1280 becomes 1).
   ''' </summary>
-  Private Const RESOLUTION_X As Integer = 01280
-  Private Const RESOLUTION_Y As Integer = 01022
+  Private Const RESOLUTION_X As Integer = 1280
+  Private Const RESOLUTION_Y As Integer = 1022
 #End Region
 
 #Region "Private Member Variables"
@@ -151,12 +151,12 @@ Public MustInherit Class BarcodeReader
     ' skipped and the rest are still reported.
     Dim astrBarcodes() As String
     Dim astrLine() As String
-    Dim astrLocation As String
+    Dim strLocation As String
     Dim astrLocations() As String
     Dim astrPoint() As String
     Dim bdBarcode As BarcodeData
-    Dim blist As New List(Of BarcodeData)
-    Dim ptlist As New List(Of PointF)
+    Dim lstBarcodes As New List(Of BarcodeData)
+    Dim lstPoints As New List(Of PointF)
     Dim intX As Integer
     Dim intY As Integer
     Dim ptCenter As PointF
@@ -196,15 +196,15 @@ Public MustInherit Class BarcodeReader
           sngYAvg = 0
           ' The list is reused for each barcode, so it must be cleared before the next one is
           ' collected.
-          ptlist.Clear()
+          lstPoints.Clear()
           '
           'Now extract each individual location
           '
-          For Each astrLocation In astrLocations
+          For Each strLocation In astrLocations
             '
             'Split the location into X and Y coordinates
             '
-            astrPoint = astrLocation.Split({","c}, 2)
+            astrPoint = strLocation.Split({","c}, 2)
 
             '
             'Extract the coordinates
@@ -221,7 +221,7 @@ Public MustInherit Class BarcodeReader
             sngYAvg += intY
 
             'Add to the list of all locations
-            ptlist.Add(New PointF(CSng(intX / (RESOLUTION_X / 2) - 1), CSng(intY / (RESOLUTION_Y / 2) - 1)))
+            lstPoints.Add(New PointF(CSng(intX / (RESOLUTION_X / 2) - 1), CSng(intY / (RESOLUTION_Y / 2) - 1)))
           Next
 
           'Compute center point
@@ -233,8 +233,8 @@ Public MustInherit Class BarcodeReader
           ptCenter = New PointF(CSng(sngXAvg / (RESOLUTION_X / 2) - 1), CSng(sngYAvg / (RESOLUTION_Y / 2) - 1))
 
           'Add to the list of detections
-          bdBarcode = New BarcodeData(astrLine(0), ptlist.ToArray(), ptCenter)
-          blist.Add(bdBarcode)
+          bdBarcode = New BarcodeData(astrLine(0), lstPoints.ToArray(), ptCenter)
+          lstBarcodes.Add(bdBarcode)
 
           Log.LogTrace("Barcode decoded: " & bdBarcode.ToString())
         Else
@@ -247,9 +247,9 @@ Public MustInherit Class BarcodeReader
     Next
 
     'If we decoded at least one barcode, send the list
-    If (blist.Count > 0) Then
+    If (lstBarcodes.Count > 0) Then
       'Capture occurred
-      BarcodesCaptured(blist.ToArray())
+      BarcodesCaptured(lstBarcodes.ToArray())
     End If
 
   End Sub
@@ -262,10 +262,10 @@ Public MustInherit Class BarcodeReader
   Private Sub BarcodesCaptured(ByVal abdBarcodes() As BarcodeData)
     ' Picks the barcode nearest the configured center. If none is nearer than the starting bound,
     ' CenterBarcode is Nothing. On equal distances the first one is kept.
-    Dim BarcodeData As BarcodeData
+    Dim bdBarcode As BarcodeData
     Dim sngCenterX As Single
     Dim sngCenterY As Single
-    Dim strDistance As String
+    Dim dblDistance As Double
     ' Normalized positions inside the frame are at most about 2.83 apart, so this bound admits any
     ' barcode in view.
     Dim sngDistance As Single = 100.0!
@@ -280,15 +280,15 @@ Public MustInherit Class BarcodeReader
     End SyncLock
 
     'Loop through barcodes to find the one closest to center
-    For Each BarcodeData In abdBarcodes
+    For Each bdBarcode In abdBarcodes
       'Calculate the distance from the center
-      strDistance = (Math.Sqrt(((BarcodeData.Center.X - sngCenterX) * (BarcodeData.Center.X - sngCenterX)) + _
-                               ((BarcodeData.Center.Y - sngCenterY) * (BarcodeData.Center.Y - sngCenterY))))
+      dblDistance = (Math.Sqrt(((bdBarcode.Center.X - sngCenterX) * (bdBarcode.Center.X - sngCenterX)) + _
+                               ((bdBarcode.Center.Y - sngCenterY) * (bdBarcode.Center.Y - sngCenterY))))
 
       'If it's closer than what we have so far take it
-      If strDistance < sngDistance Then
-        sngDistance = strDistance
-        bdCenterBarcode = BarcodeData
+      If dblDistance < sngDistance Then
+        sngDistance = dblDistance
+        bdCenterBarcode = bdBarcode
       End If
     Next
 

@@ -173,20 +173,20 @@ Public NotInheritable Class Log
  ''' Trim. Later lines get the leader so they align under the first.
  ''' </summary>
  Private Shared Function FixTextOffset(strText As String, strLeader As String) As String
-  Dim sbSB As New Text.StringBuilder
+  Dim sbBuilder As New Text.StringBuilder
   Dim astrLines() As String = strText.Split(CChar(vbCrLf))
   Dim intLoop As Integer
 
   For intLoop = 0 To astrLines.Length - 1
    If intLoop = 0 Then
-    sbSB.Append(astrLines(intLoop).Trim)
+    sbBuilder.Append(astrLines(intLoop).Trim)
    Else
-    sbSB.AppendLine()
-    sbSB.Append(strLeader & astrLines(intLoop).Trim)
+    sbBuilder.AppendLine()
+    sbBuilder.Append(strLeader & astrLines(intLoop).Trim)
    End If
   Next
 
-  Return sbSB.ToString
+  Return sbBuilder.ToString
  End Function
 
  ''' <summary>

@@ -27,8 +27,8 @@ Public Class WizardPageCollection
     End Function
 
     Public Sub AddRange(value() As WizardPage)
-        For Each wpTemp As WizardPage In value
-            List.Add(wpTemp)
+        For Each wpPage As WizardPage In value
+            List.Add(wpPage)
         Next
     End Sub
 

@@ -161,9 +161,9 @@ Public Class clsRfidFX7500
     Private Sub OnRead(ByVal sender As Object, ByVal e As Events.ReadEventArgs)
         ' Each read resets the tag's countdown to the full TagTimeout. TagAdded or TagUpdated,
         ' then BestTagUpdated, fire before TagFound.
-        Dim tTemp As Tag = AddUpdateTag(e.ReadEventData.TagData.TagID, e.ReadEventData.TagData.PeakRSSI, TagTimeout)
+        Dim tTag As Tag = AddUpdateTag(e.ReadEventData.TagData.TagID, e.ReadEventData.TagData.PeakRSSI, TagTimeout)
 
-        RaiseEvent TagFound(Me, New TagEventArgs(tTemp, tTemp.RSSI >= Threshold))
+        RaiseEvent TagFound(Me, New TagEventArgs(tTag, tTag.RSSI >= Threshold))
     End Sub
 
     ''' <summary>

@@ -114,8 +114,8 @@ Public Class frmHeightCal
                 wWizard.SelectedPage = wpTop
                 butBack.Enabled = True
 
-                Dim blnEnabled As Decimal
-                butNext.Enabled = Decimal.TryParse(txtHighPoint.Text, blnEnabled)
+                Dim decHeight As Decimal
+                butNext.Enabled = Decimal.TryParse(txtHighPoint.Text, decHeight)
                 butNext.Text = "&Next >"
 
             Case 2
@@ -128,8 +128,8 @@ Public Class frmHeightCal
                 wWizard.SelectedPage = wpBottom
                 butBack.Enabled = True
 
-                Dim blnEnabled As Decimal
-                butNext.Enabled = Decimal.TryParse(txtLowPoint.Text, blnEnabled)
+                Dim decHeight As Decimal
+                butNext.Enabled = Decimal.TryParse(txtLowPoint.Text, decHeight)
                 butNext.Text = "&Next >"
 
             Case 3

@@ -26,17 +26,17 @@ Public Class frmMovements
         Dim decHeight As Decimal = m_dmDevices.Height
 
         Log.LogTrace("Getting current height validity.")
-        Dim fHeightValid As Decimal = m_dmDevices.HeightValid
+        Dim blnHeightValid As Boolean = m_dmDevices.HeightValid
 
         Log.LogTrace("Getting current height calibration state.")
-        Dim fHeightCalibrated As Decimal = m_dmDevices.HeightCalibrated
+        Dim blnHeightCalibrated As Boolean = m_dmDevices.HeightCalibrated
 
         Log.LogTrace("Getting current tag.")
         Dim strTag As String = m_dmDevices.Tag
 
         ' Readings are read again at tap time because they may have changed since
         ' SetMovementStatus enabled the button. Same conditions as ittPickUp.Tappable.
-        If (strLocation IsNot Nothing) AndAlso fHeightValid AndAlso fHeightCalibrated AndAlso (strTag IsNot Nothing) Then
+        If (strLocation IsNot Nothing) AndAlso blnHeightValid AndAlso blnHeightCalibrated AndAlso (strTag IsNot Nothing) Then
             Try
                 Log.LogInfo("Starting movement in data store.")
                 DataStore.StartMove(strTag, Date.UtcNow, strLocation, decHeight)
@@ -61,8 +61,8 @@ Public Class frmMovements
     Private Sub ittSetDown_Click(sender As Object, e As EventArgs) Handles ittSetDown.Click
         Dim strLocation As String = m_dmDevices.Location
         Dim decHeight As Decimal = m_dmDevices.Height
-        Dim fHeightValid As Decimal = m_dmDevices.HeightValid
-        Dim fHeightCalibrated As Decimal = m_dmDevices.HeightCalibrated
+        Dim blnHeightValid As Boolean = m_dmDevices.HeightValid
+        Dim blnHeightCalibrated As Boolean = m_dmDevices.HeightCalibrated
 
         Log.LogInfo("SetDown button tapped.")
         Log.LogTrace("Getting current location.")
@@ -72,13 +72,13 @@ Public Class frmMovements
         decHeight = m_dmDevices.Height
 
         Log.LogTrace("Getting current height validity.")
-        fHeightValid = m_dmDevices.HeightValid
+        blnHeightValid = m_dmDevices.HeightValid
 
         Log.LogTrace("Getting current height calibration state.")
-        fHeightCalibrated = m_dmDevices.HeightCalibrated
+        blnHeightCalibrated = m_dmDevices.HeightCalibrated
 
         ' Unlike pick up, set down needs no tag, only location and a valid, calibrated height.
-        If (strLocation IsNot Nothing) AndAlso fHeightValid AndAlso fHeightCalibrated Then
+        If (strLocation IsNot Nothing) AndAlso blnHeightValid AndAlso blnHeightCalibrated Then
 
             Try
                 Log.LogInfo("Ending movement in data store.")
@@ -160,15 +160,15 @@ Public Class frmMovements
     Private Sub SetMovementStatus()
         Dim strLocation As String = m_dmDevices.Location
         Dim decHeight As Decimal = m_dmDevices.Height
-        Dim fHeightValid As Decimal = m_dmDevices.HeightValid
-        Dim fHeightCalibrated As Decimal = m_dmDevices.HeightCalibrated
+        Dim blnHeightValid As Boolean = m_dmDevices.HeightValid
+        Dim blnHeightCalibrated As Boolean = m_dmDevices.HeightCalibrated
         Dim strTag As String = m_dmDevices.Tag
 
         Try
             ' Both depend on MovementInProgress, one requiring it and the other its absence, so
             ' pick up and set down are never tappable together.
-            ittPickUp.Tappable = ((strLocation IsNot Nothing) AndAlso fHeightValid AndAlso fHeightCalibrated AndAlso (strTag IsNot Nothing) AndAlso Not DataStore.MovementInProgress)
-            ittSetDown.Tappable = ((strLocation IsNot Nothing) AndAlso fHeightValid AndAlso fHeightCalibrated AndAlso DataStore.MovementInProgress)
+            ittPickUp.Tappable = ((strLocation IsNot Nothing) AndAlso blnHeightValid AndAlso blnHeightCalibrated AndAlso (strTag IsNot Nothing) AndAlso Not DataStore.MovementInProgress)
+            ittSetDown.Tappable = ((strLocation IsNot Nothing) AndAlso blnHeightValid AndAlso blnHeightCalibrated AndAlso DataStore.MovementInProgress)
 
             If DataStore.MovementInProgress Then
                 lblCancel.ForeColor = Color.Red

@@ -104,16 +104,16 @@ Public Class ucTagDisplay
         Else
             ' Matches are collected first because removing controls while enumerating the same
             ' collection would break the loop. Every row holding this Tag instance is removed.
-            Dim lstTemp As New List(Of TagDisplay)
+            Dim lstRemoved As New List(Of TagDisplay)
 
             'Update all tags
             For Each ucControl As TagControl In flpItems.Controls
                 If TypeOf ucControl Is TagDisplay AndAlso CType(ucControl, TagDisplay).TagObject Is tTag Then
-                    lstTemp.Add(ucControl)
+                    lstRemoved.Add(ucControl)
                 End If
             Next
 
-            For Each ucControl As TagDisplay In lstTemp
+            For Each ucControl As TagDisplay In lstRemoved
                 flpItems.Controls.Remove(ucControl)
                 ucControl.Dispose()
             Next
