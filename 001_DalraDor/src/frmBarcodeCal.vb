@@ -40,16 +40,20 @@ Public Class frmBarcodeCal
         lblCenterX.Text = e.CenterX
         lblCenterY.Text = e.CenterY
         ' Only the reader changes here. The settings stay untouched until OK.
-        m_brReader.CenterX = e.CenterX
-        m_brReader.CenterY = e.CenterY
+        If m_brReader IsNot Nothing Then
+            m_brReader.CenterX = e.CenterX
+            m_brReader.CenterY = e.CenterY
+        End If
 
     End Sub
 
     Private Sub butOk_Click(sender As Object, e As EventArgs) Handles butOk.Click
         ' Save the new barcode positioning to the settings file.
-        modMain.Settings.BarcodeCenterX = m_brReader.CenterX
-        modMain.Settings.BarcodeCenterY = m_brReader.CenterY
-        modMain.Settings.SaveSettings()
+        If m_brReader IsNot Nothing Then
+            modMain.Settings.BarcodeCenterX = m_brReader.CenterX
+            modMain.Settings.BarcodeCenterY = m_brReader.CenterY
+            modMain.Settings.SaveSettings()
+        End If
 
         modMain.PopForm(Me)
 
@@ -57,8 +61,10 @@ Public Class frmBarcodeCal
 
     Private Sub butCancel_Click(sender As Object, e As EventArgs) Handles butCancel.Click
         ' Restore the old barcode positioning values.
-        m_brReader.CenterX = m_sngOldCenterX
-        m_brReader.CenterY = m_sngOldCenterY
+        If m_brReader IsNot Nothing Then
+            m_brReader.CenterX = m_sngOldCenterX
+            m_brReader.CenterY = m_sngOldCenterY
+        End If
 
         modMain.PopForm(Me)
 

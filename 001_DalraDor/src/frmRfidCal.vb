@@ -22,11 +22,11 @@ Public Class frmRfidCal
     Private Sub butCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butCancel.Click
         ' Scroll pushes every slider move to the reader live, so Cancel has to put the reader back
         ' to the loaded value.
-        m_rrRfid.Threshold = m_intOldThreshold
+        If m_rrRfid IsNot Nothing Then m_rrRfid.Threshold = m_intOldThreshold
         PopForm(Me)
     End Sub
 
     Private Sub tbThreshold_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbThreshold.Scroll
-        m_rrRfid.Threshold = tbThreshold.Value
+        If m_rrRfid IsNot Nothing Then m_rrRfid.Threshold = tbThreshold.Value
     End Sub
 End Class

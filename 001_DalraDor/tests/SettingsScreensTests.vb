@@ -191,6 +191,35 @@ Public Class SettingsScreensTests
     End Sub
 
     <Fact>
+    Public Sub BarcodeAndRfidCalibrationWithoutAReaderCloseAndKeepTheSavedCentre()
+        Using ahApp As New AppHost(Sub(s) s.BarcodeCenterX = 0.25F)
+            Dim frmMainForm As frmMain = ahApp.MainForm
+            Dim fnClosed As Action = Sub()
+                                         AppHost.WaitFor(Function() AppHost.OpenForm(Of frmBarcodeCal)() Is Nothing AndAlso AppHost.OpenForm(Of frmRfidCal)() Is Nothing)
+                                         Assert.Same(ahApp.Movements, AppHost.OnUi(frmMainForm, Function() frmMainForm.pnlContainer.Controls.Cast(Of Control)().Single(Function(c) c.Visible)))
+                                     End Sub
+            Dim frmBarcodeCal As frmBarcodeCal = ahApp.OpenSettingsPage(Of frmBarcodeCal)(Function(m) m.mnuSettingsBarcodeCal)
+            AppHost.OnUi(frmBarcodeCal, Sub()
+                                            AppHost.Raise(frmBarcodeCal.bpBarcode, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                            frmBarcodeCal.butCancel.PerformClick()
+                                        End Sub)
+            fnClosed()
+            frmBarcodeCal = ahApp.OpenSettingsPage(Of frmBarcodeCal)(Function(m) m.mnuSettingsBarcodeCal)
+            AppHost.OnUi(frmBarcodeCal, Sub() frmBarcodeCal.butOk.PerformClick())
+            fnClosed()
+
+            Dim frmRfidCal As frmRfidCal = ahApp.OpenSettingsPage(Of frmRfidCal)(Function(m) m.mnuSettingsRfidCal)
+            AppHost.OnUi(frmRfidCal, Sub()
+                                         frmRfidCal.tbThreshold.Value = -45
+                                         AppHost.Raise(frmRfidCal.tbThreshold, "OnScroll", EventArgs.Empty)
+                                         frmRfidCal.butCancel.PerformClick()
+                                     End Sub)
+            fnClosed()
+            Assert.Equal(0.25F, clsSettings.LoadSettings().BarcodeCenterX)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HeightCalibrationWizardSavesTheCalibrationThatTheHeightPanelThenUses()
         Using ahApp As New AppHost(Sub(s) s.HeightMeasureDevice = clsSettings.HeightMeasureDeviceTypeEnum.Emulator)
             AppHost.WaitFor(Function() DeviceManager.AnalogDevice IsNot Nothing)
